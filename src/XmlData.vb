@@ -76,6 +76,26 @@ Public Class XMLData
         Return cls
     End Function
 
+    ''' <summary>TwiSettings.xml を書き直す。キーとシークレットは XMLConsRead が読めるよう暗号化する</summary>
+    Public Shared Function XMLConsWrite(ByVal cls As TwiSettings) As Boolean
+        Dim enc As New TwiSettings()
+        If Not String.IsNullOrEmpty(cls.ConsumerKey) Then
+            enc.ConsumerKey = Encryption.TripleEncryptString(cls.ConsumerKey)
+        End If
+        If Not String.IsNullOrEmpty(cls.ConsumerSecretKey) Then
+            enc.ConsumerSecretKey = Encryption.TripleEncryptString(cls.ConsumerSecretKey)
+        End If
+        Try
+            Using fs As New FileStream(cfilename, FileMode.Create)
+                Dim serializer As New XmlSerializer(GetType(TwiSettings))
+                serializer.Serialize(fs, enc)
+            End Using
+        Catch ex As Exception
+            Return False
+        End Try
+        Return True
+    End Function
+
     ''' <summary>指定された設定名のXML型データを返す</summary>
     ''' <param name="str">設定名</param>
     ''' <returns>XMLData_str</returns>

@@ -1254,6 +1254,10 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
         End If
     End Sub
 
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        lastGUIDSave()
+    End Sub
+
     Private Function lastGUID()
         Dim strGUID As Object
         ' "0" means no GUID has been stored yet.
