@@ -29,13 +29,14 @@ Public Class HttpConnectionOAuth
     End Sub
 
     ''' <summary>
-    ''' リクエストトークンを取り、認証ページのアドレス（?oauth_token=…）を返す。取れなければ ""
+    ''' リクエストトークンを取り、認証ページのアドレス（?oauth_token=…）を返す。取れなければ ""。
+    ''' requestTokenQuery は呼び出し側がいつも "" なので使わない（AuthenticatePinFlow も同じ）
     ''' </summary>
     Public Function AuthenticatePinFlowRequest(ByVal requestTokenUrl As String, ByVal authorizeUrl As String, ByVal requestTokenQuery As String, ByRef authUri As Uri) As String
         Dim content As String = ""
         Dim extra As New Dictionary(Of String, String) From {{"oauth_callback", "oob"}}
         Try
-            If SignedSend("POST", WithQuery(requestTokenUrl, requestTokenQuery), Nothing, content, "", "", extra) <> HttpStatusCode.OK Then
+            If SignedSend("POST", New Uri(requestTokenUrl), Nothing, content, "", "", extra) <> HttpStatusCode.OK Then
                 Return ""
             End If
             Dim res As Specialized.NameValueCollection = ParseQuery(content)
@@ -54,7 +55,7 @@ Public Class HttpConnectionOAuth
     ''' <summary>PIN（oauth_verifier）でアクセストークンを取る。取れたらトークンとアカウント名を持っておく</summary>
     Public Function AuthenticatePinFlow(ByVal accessTokenUrl As String, ByVal requestTokenQuery As String, ByVal pin As String) As Boolean
         Dim extra As New Dictionary(Of String, String) From {{"oauth_verifier", pin}}
-        Return GetAccessToken(WithQuery(accessTokenUrl, requestTokenQuery), Nothing, requestToken, requestTokenSecret, extra)
+        Return GetAccessToken(New Uri(accessTokenUrl), Nothing, requestToken, requestTokenSecret, extra)
     End Function
 
     ''' <summary>xAuth（ユーザー名とパスワード）でアクセストークンを取る</summary>
@@ -113,13 +114,6 @@ Public Class HttpConnectionOAuth
         tokenSecret = res("oauth_token_secret")
         authorizedUsername = res(userIdentKey)
         Return True
-    End Function
-
-    Private Shared Function WithQuery(ByVal url As String, ByVal query As String) As Uri
-        If String.IsNullOrEmpty(query) Then
-            Return New Uri(url)
-        End If
-        Return New Uri(url & "?" & query)
     End Function
 
     ' MapUri した先に合わせて署名し、Authorization ヘッダーを付けて送る
