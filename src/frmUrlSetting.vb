@@ -9,8 +9,10 @@ Public Class frmUrlSetting
         Dim xml_str As XMLData_str = XMLData.XMLReadGUID_Spe(guid)
         cmbUrl.SelectedIndex = 0
         If xml_str IsNot Nothing Then
-            If cmbUrl.Items.IndexOf(xml_str.UrlFlg) > 0 Then
-                cmbUrl.SelectedIndex = cmbUrl.Items.IndexOf(xml_str.UrlFlg)
+            ' A setting never saved here has no UrlFlg, and Mono's IndexOf refuses Nothing.
+            Dim idx As Integer = cmbUrl.Items.IndexOf(If(xml_str.UrlFlg, ""))
+            If idx > 0 Then
+                cmbUrl.SelectedIndex = idx
             End If
             txtBitlyId.Text = xml_str.BitlyId
             txtBitlyApi.Text = xml_str.BitlyApi
