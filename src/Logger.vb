@@ -33,6 +33,8 @@ Public Class Logger
     Private Shared m_allowLogConsoleOut As Boolean = True
     ' ログ出力先
     Private Shared m_logFilePath As String = "C:\Logger.log"
+    ' ログファイルへの書き込みを一度に一つにする
+    Private Shared ReadOnly m_writeLock As New Object
 
     ' DEBUG 出力フォーマット
     Private Shared m_Log_DEBUG_Template As String = My.Resources.Log_DEBUG_Template
@@ -512,23 +514,25 @@ Public Class Logger
         Try
             ' True appends. Encoding.Default is the system ANSI code page, so characters it cannot
             ' represent are replaced in the file.
-            Using sw As New StreamWriter(LogFilePath, True, System.Text.Encoding.Default)
-                ' The wrapper only serializes use of this one writer; concurrent calls each open
-                ' their own stream, and an open that fails ends in the outer Catch.
-                Dim writer As TextWriter = TextWriter.Synchronized(sw)
-                Try
-                    writer.WriteLine(template)
-                    ' The console copy is written only after the file write succeeds.
-                    If AllowLogConsoleOut Then
-                        Console.WriteLine(template)
-                    End If
-                    writer.Flush()
-                Finally
-                    If Not sw Is Nothing Then
-                        sw.Close()
-                    End If
-                End Try
-            End Using
+            SyncLock m_writeLock
+                Using sw As New StreamWriter(LogFilePath, True, System.Text.Encoding.Default)
+                    ' Calls from other threads wait for the lock, so each opens the file after the
+                    ' last one has closed it.
+                    Dim writer As TextWriter = TextWriter.Synchronized(sw)
+                    Try
+                        writer.WriteLine(template)
+                        ' The console copy is written only after the file write succeeds.
+                        If AllowLogConsoleOut Then
+                            Console.WriteLine(template)
+                        End If
+                        writer.Flush()
+                    Finally
+                        If Not sw Is Nothing Then
+                            sw.Close()
+                        End If
+                    End Try
+                End Using
+            End SyncLock
 
 
             ' Runs after the file is closed, so the line is on disk before the SMTP exchange.

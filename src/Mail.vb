@@ -30,38 +30,39 @@ Public Class Mail
 
         ' Addresses, attachments and encodings are all built before connecting, so an invalid
         ' address, an unknown encoding name or a missing file throws before any SMTP traffic.
-        Dim message As New MailMessage()
-        Dim client As SmtpClient
+        ' All three are disposed however the send ends, which closes the attached files (the
+        ' attachments on their own too, as Mono's MailMessage leaves them open).
+        Using message As New MailMessage(), client As New SmtpClient(), attachments As AttachmentCollection = message.Attachments
 
-        With message
-            setAddressCollection(.To, toAddressList)
-            ' MailAddress rejects an empty or malformed sender.
-            .From = New MailAddress(fromAddress)
-            setAddressCollection(.CC, ccAddressList)
-            setAddressCollection(.Bcc, bccAddressList)
-            setAttachmentCollection(.Attachments, attachementFileNames)
-            .SubjectEncoding = Encoding.GetEncoding(subjectEncoding)
-            .BodyEncoding = Encoding.GetEncoding(bodyEncoding)
-            .IsBodyHtml = isBodyHtml
-            .DeliveryNotificationOptions = deliveryNotificationOptions
-            .Priority = priority
-            .Subject = subject
-            .Body = body
-        End With
+            With message
+                setAddressCollection(.To, toAddressList)
+                ' MailAddress rejects an empty or malformed sender.
+                .From = New MailAddress(fromAddress)
+                setAddressCollection(.CC, ccAddressList)
+                setAddressCollection(.Bcc, bccAddressList)
+                setAttachmentCollection(.Attachments, attachementFileNames)
+                .SubjectEncoding = Encoding.GetEncoding(subjectEncoding)
+                .BodyEncoding = Encoding.GetEncoding(bodyEncoding)
+                .IsBodyHtml = isBodyHtml
+                .DeliveryNotificationOptions = deliveryNotificationOptions
+                .Priority = priority
+                .Subject = subject
+                .Body = body
+            End With
 
-        client = New SmtpClient()
-        With client
-            .Host = smtpHostName
-            .Port = smtpPort
-            ' Credentials are set after UseDefaultCredentials because assigning the flag resets
-            ' Credentials.
-            .UseDefaultCredentials = useDefaultCredentials
-            If Not useDefaultCredentials Then
-                .Credentials = New NetworkCredential(smtpUserName, smtpPassword)
-            End If
-            ' Synchronous; with no To, CC or BCC address, Send throws InvalidOperationException.
-            .Send(message)
-        End With
+            With client
+                .Host = smtpHostName
+                .Port = smtpPort
+                ' Credentials are set after UseDefaultCredentials because assigning the flag resets
+                ' Credentials.
+                .UseDefaultCredentials = useDefaultCredentials
+                If Not useDefaultCredentials Then
+                    .Credentials = New NetworkCredential(smtpUserName, smtpPassword)
+                End If
+                ' Synchronous; with no To, CC or BCC address, Send throws InvalidOperationException.
+                .Send(message)
+            End With
+        End Using
     End Sub
 
     ''' <summary>

@@ -37,7 +37,8 @@ Public Class MyCommon
                 For Each ch As Char In _input
                     ' The first character above 127 parses the whole text as a Uri and restarts
                     ' the loop once: above 255 over PathAndQuery, 128 to 255 over the text after
-                    ' scheme and authority.
+                    ' scheme and authority. After that each character above 127 is written as its
+                    ' UTF-8 bytes, as the Uri writes them: é (U+00E9) becomes %C3%A9.
                     If (Convert.ToInt32(ch) > 255) Then
                         If (baseuri Is Nothing) Then
                             baseuri = New Uri(_input)
@@ -45,6 +46,7 @@ Public Class MyCommon
                             output.Length = 0
                             Continue Do
                         End If
+                        output.Append(Uri.EscapeDataString(ch))
                     ElseIf (Convert.ToInt32(ch) > 127) Then
                         If (baseuri Is Nothing) Then
                             baseuri = New Uri(_input)
@@ -52,8 +54,7 @@ Public Class MyCommon
                             output.Length = 0
                             Continue Do
                         End If
-                        ' One byte per code point, not UTF-8: é (U+00E9) becomes %E9.
-                        output.Append("%" + Convert.ToInt16(ch).ToString("X2").ToUpper())
+                        output.Append(Uri.EscapeDataString(ch))
                     Else
                         output.Append(ch)
                     End If

@@ -27,11 +27,14 @@ Public Class XMLData
                 cls.AccessTokenSecret = Encryption.TripleEncryptString(cls.AccessTokenSecret)
             End If
 
-            ' This serializes a single XMLData_str, not the array that XMLRead_All expects.
-            Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(XMLData_str))
-            Dim fs As FileStream = New FileStream(fileName, FileMode.Create)
-            serializer.Serialize(fs, cls)
-            fs.Close()
+            ' The profile takes the place of the one with its GUID, or goes at the end, and the
+            ' list is written as the array that XMLRead_All expects.
+            Dim list As New List(Of XMLData_str)
+            Dim datas As XMLData_str() = CType(XMLRead_All(), XMLData_str())
+            If datas IsNot Nothing Then list.AddRange(datas)
+            Dim idx As Integer = list.FindIndex(Function(d) d.GUID = cls.GUID)
+            If idx < 0 Then list.Add(cls) Else list(idx) = cls
+            If Not XMLWrite(list.ToArray()) Then Return False
 
             cls = Nothing
         Catch ex As IOException
@@ -51,9 +54,9 @@ Public Class XMLData
 
         Try
 
-            Dim fs As New FileStream(cfilename, FileMode.Open)
-            cls = DirectCast(serializer.Deserialize(fs), TwiSettings)
-            fs.Close()
+            Using fs As New FileStream(cfilename, FileMode.Open)
+                cls = DirectCast(serializer.Deserialize(fs), TwiSettings)
+            End Using
 
         Catch ex As System.IO.FileNotFoundException
             MsgBox("設定ファイルがありません", MsgBoxStyle.Exclamation, "＠dream")
@@ -202,6 +205,8 @@ Public Class XMLData
         If Not String.IsNullOrEmpty(GUIDStr) And cls Is Nothing Then
             '単に削除のみ
             Dim ser1 As XMLData_str() = CType(XMLRead_All(), XMLData_str())
+            ' Nothing to delete when the file can't be read or has no such GUID.
+            If ser1 Is Nothing OrElse Not ser1.Any(Function(d) d.GUID = GUIDStr) Then Return False
             ' The result has one slot fewer. After the match, idx = 1 shifts later entries down,
             ' so with [A,B,C] and B's GUID the result is [A,C].
             Dim ser2(ser1.Length - 2) As XMLData_str
@@ -255,6 +260,7 @@ Public Class XMLData
             End If
 
             Dim ser As XMLData_str() = CType(XMLRead_All(), XMLData_str())
+            If ser Is Nothing Then Return False
             Dim ser2(ser.Length - 1) As XMLData_str
 
             For k As Integer = 1 To ser.Length '取れたデータの数だけ
@@ -293,9 +299,9 @@ Public Class XMLData
 
         Try
 
-            Dim fs As New FileStream(fileName, FileMode.Open)
-            cls = DirectCast(serializer.Deserialize(fs), XMLDt)
-            fs.Close()
+            Using fs As New FileStream(fileName, FileMode.Open)
+                cls = DirectCast(serializer.Deserialize(fs), XMLDt)
+            End Using
 
         Catch ex As System.IO.FileNotFoundException
             Return Nothing

@@ -170,7 +170,7 @@ Public Class frmMain
             ElseIf SAMSflg = 1 Then
                 Dim ArySetName As String()
                 ArySetName = XMLData.XMLRead_Items()
-                If ArySetName Is Nothing Then
+                If ArySetName Is Nothing OrElse ArySetName.Length < 1 Then
                     NewNameSetting()
                     TryAuthChange()
                 Else
@@ -211,12 +211,15 @@ Public Class frmMain
                 btnPost.Enabled = False
             End If
 
-            ' Must run after TSCmbSet is filled. Setting SelectedIndex raises
-            ' SelectedIndexChanged, which rebuilds the text and the connection for that setting.
-            lastGUIDRead()
+            ' Must run after TSCmbSet is filled, which only MS mode does. Setting SelectedIndex
+            ' raises SelectedIndexChanged, which rebuilds the text and the connection for that
+            ' setting.
+            If SAMSflg = 2 Then
+                lastGUIDRead()
+            End If
 
         Catch ex As Exception
-
+            MsgBox("起動時にエラーが発生しました。" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "＠dream")
         End Try
 
     End Sub
@@ -325,7 +328,10 @@ Public Class frmMain
             If dlg.ShowDialog = DialogResult.OK Then
                 pin_Str = dlg.GetValue()
                 auth_flg = Con.AuthenticatePinFlow("https://api.twitter.com/oauth/access_token", "", Trim(pin_Str)) 'ユーザー認証
-                Con.OAuthTokenWrite(GUID)
+                ' A wrong PIN leaves the tokens already stored for this setting as they are.
+                If auth_flg Then
+                    Con.OAuthTokenWrite(GUID)
+                End If
                 Dim T_len As Integer = StrCount.TwiStrCnt(TextBox1.Text)
                 If auth_flg = False Then
                     MsgBox("入力に誤りがあります。メニューから認証設定画面を選んでやり直してください", MsgBoxStyle.Exclamation, "＠dream")
@@ -366,8 +372,8 @@ Public Class frmMain
                     MsgBox("認証設定が未設定です。設定編集画面から認証してください", MsgBoxStyle.Exclamation, "＠dream")
                 End If
 
-                dlg.Dispose()
             End If
+            dlg.Dispose()
 
         End If
 
@@ -859,7 +865,7 @@ Public Class frmMain
                 str = CreateWord.CreateTweet(xml_str.Temp, col)
             Else
                 ' デフォルトテンプレート使用
-                str = CreateWord.CreateTweet(xml_str.Temp, col)
+                str = CreateWord.CreateTweet(DefTemp, col)
             End If
 
             ' The short URL is swapped into the built text afterwards, for every occurrence of the
@@ -932,7 +938,7 @@ Public Class frmMain
                 str = CreateWord.CreateTweet(xml_str.Temp, col)
             Else
                 ' デフォルトテンプレート使用
-                str = CreateWord.CreateTweet(xml_str.Temp, col)
+                str = CreateWord.CreateTweet(DefTemp, col)
             End If
 
         Else
@@ -1048,9 +1054,11 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
                 Dim xml_Twi As TwiSettings = XMLData.XMLConsRead()
                 If xml_Twi Is Nothing Then
                     Me.Close()
+                    Exit Sub
                 End If
                 If xml_Twi.ConsumerKey Is Nothing And xml_Twi.ConsumerSecretKey Is Nothing Then
                     Me.Close()
+                    Exit Sub
                 End If
                 Con.Initialize(xml_Twi.ConsumerKey, xml_Twi.ConsumerSecretKey, "", "", "screen_name")
                 httpCon = Con
@@ -1062,9 +1070,11 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
                 Dim xml_Twi As TwiSettings = XMLData.XMLConsRead()
                 If xml_Twi Is Nothing Then
                     Me.Close()
+                    Exit Sub
                 End If
                 If xml_Twi.ConsumerKey Is Nothing And xml_Twi.ConsumerSecretKey Is Nothing Then
                     Me.Close()
+                    Exit Sub
                 End If
                 Con.Initialize(xml_Twi.ConsumerKey, xml_Twi.ConsumerSecretKey, xmlcheck.AccessToken, xmlcheck.AccessTokenSecret, "screen_name")
                 httpCon = Con
@@ -1092,7 +1102,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
         Dim ArySetName As String() = XMLData.XMLRead_Items()
         ' Cancel keeps the current selection only if its name still exists after the dialog;
         ' otherwise the list is rebuilt.
-        If result = DialogResult.Cancel Then
+        If result = DialogResult.Cancel AndAlso ArySetName IsNot Nothing Then
             For i As Integer = 0 To ArySetName.Length - 1
                 If ArySetName(i) = TSCmbSet.Text Then
                     '現在設定されている設定を返す
@@ -1106,7 +1116,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
         TSCmbSet.Items.Clear()
 
         '設定名の配列を更新後再度掲載
-        If ArySetName.Length = 0 Then
+        If ArySetName Is Nothing OrElse ArySetName.Length = 0 Then
             NewNameSetting()
             Dim xml_str As XMLData_str = XMLData.XMLReadGUID_Spe(GUID)
             TSCmbSet.Items.Add(xml_str.SettingName)

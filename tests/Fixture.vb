@@ -1,3 +1,6 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+
 ''' <summary>
 ''' All tests share one settings folder (XMLData.CreatePath may run once a process): the test output
 ''' folder, which holds the stand-in's TwiSettings.xml. Tests run one at a time.
@@ -28,6 +31,34 @@ Public Module Fixture
             Return Global.Twitter.My.MyProject.Forms.frmMain
         End Get
     End Property
+
+    ''' <summary>Runs act while a timer closes each modal form it opens (a dialog or a message box); returns their titles.</summary>
+    Public Function ClosingModals(ByVal act As Action) As List(Of String)
+        Dim closed As New List(Of String)
+        Using closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(open) open.Modal).ToArray()
+                                            closed.Add(f.Text)
+                                            f.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            act()
+        End Using
+        Return closed
+    End Function
+
+    ''' <summary>
+    ''' Puts XMLData's file names back as they are before CreatePath, for a frmMain Load, which calls it
+    ''' with the exe's folder: the output folder, as xunit.runner.json turns shadow copying off.
+    ''' </summary>
+    Public Sub LetLoadSetThePaths()
+        For Each name As String In {"fileName", "cfilename"}
+            Dim field As FieldInfo = GetType(XMLData).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static)
+            Dim value As String = field.GetValue(Nothing)
+            field.SetValue(Nothing, "." & value.Substring(value.LastIndexOf("\")))
+        Next
+    End Sub
 
     ''' <summary>Adds a setting the way frmMain does (NewNameSetting) and makes it the current one.</summary>
     Public Function NewSetting() As String

@@ -48,21 +48,22 @@ Public Class SelectSettingsTests
         End Using
         Assert.Equal(first, MainForm.getValue_guid())
 
-        ' The timer closes the refusal's message box.
-        Using dlg As New frmSelectSettings(), closer As New Timer With {.Interval = 200}
-            AddHandler closer.Tick, Sub()
-                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(open) open.Modal).ToArray()
-                                            f.Close()
-                                        Next
-                                    End Sub
+        Using dlg As New frmSelectSettings()
             dlg.Show()
             dlg.lstSettings.SelectedIndex = 1
             dlg.txtName.Text = "新しい設定"
-            closer.Start()
-            dlg.btnRename.PerformClick()
-            closer.Stop()
+            ClosingModals(Sub() dlg.btnRename.PerformClick())
         End Using
         Assert.Equal({"新しい設定", "新しい設定(1)"}, XMLData.XMLRead_Items())
+    End Sub
+
+    <Fact>
+    Public Sub TheEditorClosedOverAMissingFileLeavesANewSettingInTheCombo()
+        Using frm As New frmMain()
+            ClosingModals(Sub() frm.TSBtnNinsho.PerformClick())
+            Assert.Equal({"新しい設定"}, XMLData.XMLRead_Items())
+            Assert.Equal("新しい設定", frm.TSCmbSet.Text)
+        End Using
     End Sub
 
     <Fact>

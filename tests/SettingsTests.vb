@@ -39,6 +39,13 @@ Public Class SettingsTests
         Assert.True(XMLData.XMLChange_UpDown("新しい設定", "新しい設定(2)"))
         Assert.Equal({"賃貸", "新しい設定", "新しい設定(2)"}, XMLData.XMLRead_Items())
         Assert.Equal(third, XMLData.XMLRead_Spe("新しい設定(2)").GUID)
+
+        ' XMLWriter saves one setting in its place in the list.
+        cls = XMLData.XMLReadGUID_Spe(third)
+        cls.Tag1 = "物件"
+        Assert.True(XMLData.XMLWriter(cls))
+        Assert.Equal({"賃貸", "新しい設定", "新しい設定(2)"}, XMLData.XMLRead_Items())
+        Assert.Equal("物件", XMLData.XMLReadGUID_Spe(third).Tag1)
     End Sub
 
     <Fact>

@@ -36,5 +36,8 @@ Public Class ShortUrlTests
         Dim encoded As String = ShortUrl.Make(UrlConverter.Bitly, "http://example.com/%E7%89%A9%E4%BB%B6/201")
         Assert.Equal(encoded, ShortUrl.Make(UrlConverter.Bitly, "http://example.com/物件/201"))
         Assert.NotEqual(encoded, ShortUrl.Make(UrlConverter.Bitly, "http://example.com/物件/202"))
+        ' An accented letter first, then kanji: all of it in UTF-8.
+        Assert.Equal(ShortUrl.Make(UrlConverter.Bitly, "http://example.com/caf%C3%A9/%E7%89%A9%E4%BB%B6"),
+                     ShortUrl.Make(UrlConverter.Bitly, "http://example.com/café/物件"))
     End Sub
 End Class
