@@ -445,7 +445,6 @@ Public Class XMLData
     ''' </summary>
     Public Shared Function XMLChange_UpDown(ByVal SetName As String, ByVal SetName2 As String)
         Try
-            Dim tmp As String = ""
             Dim chk As Boolean = False
             Dim idm As Integer = 0
             Dim idmcls As XMLData_str = Nothing

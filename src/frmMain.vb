@@ -48,9 +48,6 @@ Public Class frmMain
             'SSLを使用できるようにする
             HttpConnection.InitializeConnection(20, HttpConnection.ProxyType.IE, "", 0, 0, "")
 
-            'プロセス名を取得する
-            Dim myProcessName As String = System.Diagnostics.Process.GetCurrentProcess().ProcessName
-
             WindowState = FormWindowState.Normal
             ' Manual is needed for the Location set in wndSet_SizePosi to take effect; the
             ' designer's CenterScreen would otherwise place the form itself.
@@ -230,8 +227,7 @@ Public Class frmMain
     ''' after a successful PIN.
     ''' </summary>
     Sub TryAuth()
-        Dim xml_str As New XMLData_str
-        xml_str = XMLData.XMLReadGUID_Spe(GUID)
+        Dim xml_str As XMLData_str = XMLData.XMLReadGUID_Spe(GUID)
         If xml_str Is Nothing Then
             '未出の設定ファイル
         Else
@@ -521,7 +517,6 @@ Public Class frmMain
 
         'バッファー
         Dim buffer As String
-        Dim ubuff As urlUndo
 
         '説明　選択されているか否か
         '選択されていれば	選択されているもの　がURLの時　そのURLを短縮する
@@ -637,9 +632,6 @@ Public Class frmMain
         '入力済みテキストエリアをクリア
         TextBox1.Clear()
 
-        '設定出力の初期化
-        Dim str As String = Nothing
-
         'コマンドライン引数を配列に格納
         Dim col As NameValueCollection = Nothing
         If (CreateWord.DelimiterDelCom(Command()) = True) Then
@@ -692,8 +684,6 @@ Public Class frmMain
     Friend Sub DataSet()
 
         Try
-            Dim rtnFlagSA As Boolean
-            rtnFlagSA = Nothing
             Dim comName As String = Nothing
             Dim fileName As String = Nothing
 
@@ -827,10 +817,8 @@ Public Class frmMain
     Private Function Create_Word()
         Dim xml_str As XMLData_str
         xml_str = XMLData.XMLReadGUID_Spe(GUID)
-        Dim col As New NameValueCollection
-
         Dim bitly_url As String = ""
-        col = CreateWord.GetEachItem()
+        Dim col As NameValueCollection = CreateWord.GetEachItem()
 
         '全てのテキストからコマンドキー無ければすべて設定が空のはずなので
         Dim flg As Boolean = False
@@ -1044,8 +1032,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
         TextBox1.Text = Create_Word()
 
         If Not (String.IsNullOrEmpty(settingName)) Then
-            Dim xmlcheck As New XMLData_str
-            xmlcheck = XMLData.XMLReadGUID_Spe(GUID)
+            Dim xmlcheck As XMLData_str = XMLData.XMLReadGUID_Spe(GUID)
             ' Without both a token and a secret, the connection carries only the consumer pair and
             ' posting stays disabled.
             If String.IsNullOrEmpty(xmlcheck.AccessToken) Or String.IsNullOrEmpty(xmlcheck.AccessTokenSecret) Then
@@ -1164,7 +1151,6 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
     Private Sub TSBtnManual_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim sInfo As New System.Diagnostics.ProcessStartInfo()
         Dim p As New System.Diagnostics.Process()
-        Dim str_ary As New ArrayList
         Dim filename As String = XMLData.getDirPath & "\B_help\MSTwitterManual.pdf"
         Try
 
@@ -1210,8 +1196,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
     ''' saved on another monitor is pulled back onto the primary one.
     ''' </summary>
     Private Sub wndSet_SizePosi()
-        Dim desktopSize As New Drawing.Rectangle
-        desktopSize = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea
+        Dim desktopSize As Drawing.Rectangle = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea
 
         Dim setWidth As Integer
         Dim setHeight As Integer
