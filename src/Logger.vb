@@ -576,7 +576,7 @@ Public Class Logger
                         .WriteLine(StrDup(50, "="))
                     End If
                     .WriteLine("No:" & idx.ToString())
-                    .WriteLine(ex2.GetType().Name.ToString())
+                    .WriteLine(ex2.GetType().Name)
                     .WriteLine("(呼び出しスタック)" & ex2.Source)
                     .WriteLine("(内部メッセージ  )" & ex2.Message)
                     ' TargetSite is Nothing for an exception that was created but never thrown.
@@ -612,7 +612,7 @@ Public Class Logger
 
         Catch exx As Exception
             ' A short fallback naming the failure type, so the log line is still written.
-            Return "例外情報の取得に失敗しました" + vbCrLf + exx.GetType().Name.ToString
+            Return "例外情報の取得に失敗しました" + vbCrLf + exx.GetType().Name
         End Try
     End Function
 

@@ -342,7 +342,7 @@ Public Class frmMain
             Else
                 ' Cancel keeps the stored authorisation only when both the token and the secret
                 ' exist; otherwise the setting is left unauthorised.
-                If Not ((xml_str Is Nothing)) Then
+                If xml_str IsNot Nothing Then
                     If Not String.IsNullOrEmpty(xml_str.AccessToken) And Not String.IsNullOrEmpty(xml_str.AccessTokenSecret) Then
                         Con.Initialize(xml_Twi.ConsumerKey, xml_Twi.ConsumerSecretKey, xml_str.AccessToken, xml_str.AccessTokenSecret, "screen_name")
                         xml_Twi = Nothing
@@ -1320,7 +1320,7 @@ System.Reflection.Assembly.GetExecutingAssembly.Location)
             ' process's own name.
             Dim ps As Process() = Process.GetProcessesByName("twiatdre")
             Dim p As System.Diagnostics.Process = Process.GetCurrentProcess
-            For Each ck As Object In ps
+            For Each ck As Process In ps
                 If ck.Id = p.Id Then
                     Continue For
                 End If
