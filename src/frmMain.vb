@@ -39,7 +39,7 @@ Public Class frmMain
     Private Shared Function SetForegroundWindow(ByVal hWnd As IntPtr) As Boolean
     End Function
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' Application.ThreadException covers only unhandled exceptions on the UI thread. The
             ' handler is shared and is added each time Load runs.
@@ -375,7 +375,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPost.Click
+    Private Sub btnPost_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPost.Click
 
 
         PostStatus(TextBox1.Text, 0)
@@ -491,16 +491,16 @@ Public Class frmMain
 
     Private Sub url_btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles url_btn.Click
         'URL短縮処理
-        Dim Bitly As UrlConverter
+        Dim converter As UrlConverter
         If Combo1.Text = "bit.ly" Then
-            Bitly = UrlConverter.Bitly
-            UrlConvert(Bitly)
+            converter = UrlConverter.Bitly
+            UrlConvert(converter)
         ElseIf Combo1.Text = "j.mp" Then
-            Bitly = UrlConverter.Jmp
-            UrlConvert(Bitly)
+            converter = UrlConverter.Jmp
+            UrlConvert(converter)
         ElseIf Combo1.Text = "is.gd" Then
-            Bitly = UrlConverter.Isgd
-            UrlConvert(Bitly)
+            converter = UrlConverter.Isgd
+            UrlConvert(converter)
         Else
             Exit Sub
         End If
