@@ -27,12 +27,6 @@ Public Class HttpConnection
                 proxy = Nothing
             Case ProxyType.IE
                 proxy = WebRequest.GetSystemWebProxy()
-            Case ProxyType.Specified
-                Dim specified As New WebProxy(proxyAddress, proxyPort)
-                If Not String.IsNullOrEmpty(proxyUser) Then
-                    specified.Credentials = New NetworkCredential(proxyUser, proxyPassword)
-                End If
-                proxy = specified
         End Select
     End Sub
 

@@ -134,15 +134,11 @@ Public Class HttpConnectionOAuth
             Next
         End If
 
-        ' 署名の元：oauth_*、param、クエリのすべてを符号化して名前、値の順に並べる
+        ' 署名の元：oauth_* と param のすべてを符号化して名前、値の順に並べる
         Dim all As New List(Of KeyValuePair(Of String, String))(oauth)
         If param IsNot Nothing Then
             all.AddRange(param)
         End If
-        Dim query As Specialized.NameValueCollection = ParseQuery(target.Query)
-        For Each key As String In query.AllKeys
-            all.Add(New KeyValuePair(Of String, String)(key, query(key)))
-        Next
         Dim normalized As String = String.Join("&", all.Select(Function(kv) UrlEncode(kv.Key) & "=" & UrlEncode(kv.Value)).OrderBy(Function(p) p.Substring(0, p.IndexOf("="c)), StringComparer.Ordinal).ThenBy(Function(p) p, StringComparer.Ordinal))
         Dim baseString As String = method.ToUpper() & "&" & UrlEncode(target.GetLeftPart(UriPartial.Path)) & "&" & UrlEncode(normalized)
         Using hmac As New HMACSHA1(Encoding.ASCII.GetBytes(UrlEncode(consumerSecret) & "&" & UrlEncode(tknSecret)))
